@@ -73,7 +73,7 @@ Public Class FTASupport
 
         If MenuName = "-FTA" Then
 
-            If MenuLocation = "Diagram" Then Return {My.Resources.MENU_CALCULATE, My.Resources.MENU_AUTOLAYOUT, My.Resources.MENU_UNDOLAYOUT} ' ダイアグラムの場合
+            If MenuLocation = "Diagram" Then Return {My.Resources.MENU_CALCULATE, My.Resources.MENU_AUTOLAYOUT, My.Resources.MENU_UNDOLAYOUT, My.Resources.MENU_PROBABILITY_OVER_1} ' ダイアグラムの場合
 
             Return {My.Resources.MENU_ABOUT} ' それ以外の場合
 

@@ -283,6 +283,7 @@ NextConnect_Point:
             ' Then update the connector line
             If cur.connectorID <> Nothing Then
                 Me.UpdateLinkPath(_diagramLinkBuffer(CStr(cur.connectorID)), parent, cur)
+                Me.UpdateConnectorStyle(cur.connectorID)
             End If
         Next
 

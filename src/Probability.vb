@@ -97,6 +97,7 @@ Public Class Probability
             If Me.Value = 0 Then Me.Value = 1
             Me.Value = Me.Value * target.Value   'Prob値の場合
             If Me.isFitValue Or target.isFitValue Then
+                Me._fitValue = Me.Value
                 Me.isFitValue = True
             ElseIf target.isPercentValue Then
                 Me.isPercentValue = True
@@ -128,6 +129,7 @@ Public Class Probability
             ' EnsureCorrectValue.
             Me.Value = Me.Value + target.Value 'Prob値の場合
             If Me.isFitValue Or target.isFitValue Then
+                Me._fitValue = Me.Value
                 Me.isFitValue = True
             ElseIf target.isPercentValue Then
                 Me.isPercentValue = True
