@@ -148,7 +148,6 @@ Public Class Layouter
             Dim child As MyDiagramObject
             child = parent.AddChild(objID)
 
-            _layoutObjects.Add(child, CStr(objID))
             child.Copy(dgmObj)
 
             ' Assign the connector ID
@@ -160,6 +159,8 @@ Public Class Layouter
             If Me.CreateTree(child) = False Then
                 Return False
             End If
+            ' Added after the check above, so a cycle is reported rather than failing as a duplicate key.
+            _layoutObjects.Add(child, CStr(objID))
 
 
 NextConnect_Point:
