@@ -12,24 +12,22 @@ Public Class FTASupport
         ' resources.
         Select Case My.Application.UICulture.Name
             Case "ja-JP"
-                ' Exit Select skips the settings upgrade, so a disabled add-in leaves saved
-                ' settings untouched.
-                If (Repository.LibraryVersion < 1400) Then
-                    MsgBox(My.Resources.MSG_NECESSARYADDINVERSION, vbCritical, My.Resources.TITLE_MESSAGEBOX)
-                    _disabled = True
-                    Exit Select
-                End If
-
-                ' Saved settings are carried forward, but FITmode is reset to False on every
-                ' connect.
-                My.Settings.Upgrade()
-                My.Settings.FITmode = False
-                My.Settings.Save()
-
             Case Else
                 My.Application.ChangeUICulture("en")
-
         End Select
+
+        ' Exit Sub skips the settings upgrade, so a disabled add-in leaves saved settings
+        ' untouched.
+        If (Repository.LibraryVersion < 1400) Then
+            MsgBox(My.Resources.MSG_NECESSARYADDINVERSION, vbCritical, My.Resources.TITLE_MESSAGEBOX)
+            _disabled = True
+            Exit Sub
+        End If
+
+        ' Saved settings are carried forward, but FITmode is reset to False on every connect.
+        My.Settings.Upgrade()
+        My.Settings.FITmode = False
+        My.Settings.Save()
     End Sub
 
     'Called Before EA starts to check Add-In Exists
@@ -333,7 +331,8 @@ Err_:
         ' The first pass looks for the same element on another diagram. Only when that finds
         ' nothing does the second pass, with dgmID reset to 0, search other same-named elements on
         ' any diagram.
-        dgmID = Common.g_rep.GetCurrentDiagram().DiagramID
+        Dim dgm As EA.Diagram = Common.g_rep.GetCurrentDiagram()
+        If Not dgm Is Nothing Then dgmID = dgm.DiagramID
         If dgmID <> 0 Then
             Dim id As Integer = CInt(GetIDsOfTransfer(elem, dgmID))
             If id <> 0 And dgmID <> 0 Then Return id

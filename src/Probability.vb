@@ -8,6 +8,7 @@ Public Class Probability
 
     Private _probalility As Double = 0
     Private _fitValue As Double = 0
+    Private _cleared As Boolean
     Private _elementName As String
     Private _eaTag As TaggedValue
     Public Property isFitValue As Boolean
@@ -93,8 +94,8 @@ Public Class Probability
             Me.Value = Me.Value + target.Value 'FIT値の場合
 
         Else
-            ' A zero value acts as the start of the product, so 0 AND 0.2 gives 0.2.
-            If Me.Value = 0 Then Me.Value = 1
+            ' A cleared value acts as the start of the product, so the first input is taken as it is.
+            If _cleared Then Me.Value = 1
             Me.Value = Me.Value * target.Value   'Prob値の場合
             If Me.isFitValue Or target.isFitValue Then
                 Me._fitValue = Me.Value
@@ -104,6 +105,7 @@ Public Class Probability
             End If
 
         End If
+        _cleared = False
         EnsureCorrectValue()
         Return Me
 
@@ -150,6 +152,7 @@ Public Class Probability
 
     Public Sub Clear()
         Me.Value = 0
+        _cleared = True
     End Sub
 
     Private Sub EnsureCorrectValue()

@@ -19,19 +19,12 @@ Public Class AddInTests
     End Sub
 
     <Test>
-    Public Sub Japanese_ChecksTheLibraryVersionAndResetsFit()
+    Public Sub Japanese_KeepsItsCultureAndEachConnectResetsFit()
         Dim tree = Model("1 ANDgate -", "")
-        Try
-            Run(tree, {"click", FIT})
-            Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("ja-JP")
-            StringAssert.Contains("Use FIT Values: enabled=True checked=False", Run(tree, {"open", "1", "menu"}))
-            Dim output = Run(tree.Replace("1558", "1399"), {"open", "1", "menu"})
-            CollectionAssert.AreEqual({"FTA: This add-in needs a newer version of the modelling tool."}, Shown)
-            StringAssert.Contains("Use FIT Values: enabled=False", output)
-            Assert.AreEqual("ja-JP", Threading.Thread.CurrentThread.CurrentUICulture.Name)
-        Finally
-            If Run(tree, {"open", "1", "menu"}).Contains("checked=True") Then Run(tree, {"click", FIT})
-        End Try
+        Run(tree, {"click", FIT})
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("ja-JP")
+        StringAssert.Contains("Use FIT Values: enabled=True checked=False", Run(tree, {"open", "1", "menu"}))
+        Assert.AreEqual("ja-JP", Threading.Thread.CurrentThread.CurrentUICulture.Name)
     End Sub
 
     <Test>

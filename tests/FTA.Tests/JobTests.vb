@@ -11,6 +11,9 @@ Public Class JobTests
         CollectionAssert.IsEmpty(Shown)
         StringAssert.StartsWith("en", Threading.Thread.CurrentThread.CurrentUICulture.Name)
         StringAssert.Contains("About FTA: enabled=True", output)
+        output = Run(Model(Tree, Links).Replace("1558", "1399"), {"open", "1", "menu"})
+        CollectionAssert.AreEqual({"FTA: This add-in needs a newer version of the modelling tool."}, Shown)
+        StringAssert.Contains("Use FIT Values: enabled=False", output)
     End Sub
 
     <Test>
@@ -31,19 +34,16 @@ Public Class JobTests
         Assert.AreEqual("0.2", Tag(4, "NUMBER"))
         Assert.AreEqual("0.3", Tag(1, "NUMBER"))
         CollectionAssert.AreEqual({"FTA: The calculation is complete."}, Shown)
+        Run(Model(Tree.Replace("0.5 C", "0 C"), Links), {"open", "1", "select", "1", "click", CALCULATE})
+        Assert.AreEqual("0", Tag(4, "NUMBER"))
     End Sub
 
     <Test>
     Public Sub Fit_AndAddsAndOrTakesTheReciprocalSum()
         Dim fitTree = Model("1 event _;2 ANDgate -;3 basicfault 10;4 event _;5 ORgate -;6 basicfault 10;7 basicfault 40", Links)
-        Try
-            StringAssert.Contains("Use FIT Values: enabled=True checked=True", Run(fitTree, {"click", FIT, "open", "1", "menu"}))
-            Run(fitTree, {"open", "1", "select", "1", "click", CALCULATE})
-            Assert.AreEqual("8", Tag(4, "NUMBER"))
-            Assert.AreEqual("18", Tag(1, "NUMBER"))
-        Finally
-            Run(fitTree, {"click", FIT})
-        End Try
+        StringAssert.Contains("Use FIT Values: enabled=True checked=True", Run(fitTree, {"click", FIT, "open", "1", "menu", "select", "1", "click", CALCULATE}))
+        Assert.AreEqual("8", Tag(4, "NUMBER"))
+        Assert.AreEqual("18", Tag(1, "NUMBER"))
     End Sub
 
     <Test>
