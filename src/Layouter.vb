@@ -68,9 +68,9 @@ Public Class Layouter
         Me.CalculateWidth(rootObject)
 
         ' Move the tree to the middle so we can take more room
-        Dim queue As Long = (rootObject.left + rootObject.right) \ 2 - rootObject.requiredWidth \ 2
-        If queue < 0 Then
-            MsgBox(My.Resources.MSG_NOSPACE_1 + ControlChars.NewLine + My.Resources.MSG_NOSPACE_2 + ControlChars.NewLine + String.Format(My.Resources.MSG_NOSPACE_3, CStr(-queue)), vbOKOnly, My.Resources.TITLE_MESSAGEBOX)
+        Dim treeLeft As Long = (rootObject.left + rootObject.right) \ 2 - rootObject.requiredWidth \ 2
+        If treeLeft < 0 Then
+            MsgBox(My.Resources.MSG_NOSPACE_1 + ControlChars.NewLine + My.Resources.MSG_NOSPACE_2 + ControlChars.NewLine + String.Format(My.Resources.MSG_NOSPACE_3, CStr(-treeLeft)), vbOKOnly, My.Resources.TITLE_MESSAGEBOX)
             ' Nothing has moved and the undo buffer is untouched, so the previous undo stays
             ' available.
             Me.ClearInternalCache()
@@ -181,12 +181,12 @@ NextConnect_Point:
 
         ' Loop each child to calculate the one it needs.
 
-        For Each It As Long In obj.children
-            If _layoutObjects.Contains(CStr(It)) = False Then
+        For Each childID As Long In obj.children
+            If _layoutObjects.Contains(CStr(childID)) = False Then
                 GoTo NextConnect_Point
             End If
 
-            Child = _layoutObjects(CStr(It))
+            Child = _layoutObjects(CStr(childID))
 
             If Child IsNot Nothing Then
                 Me.CalculateWidth(Child)
@@ -241,8 +241,8 @@ NextConnect_Point:
         End If
 
         Dim cur As MyDiagramObject
-        Dim parentLeft As Long
-        Dim parentTop As Long
+        Dim height As Long
+        Dim width As Long
         Dim curOffset As Long = 1
         For i = 1 To parent.children.Count
             cur = _layoutObjects(CStr(parent.children(i)))
@@ -250,26 +250,25 @@ NextConnect_Point:
             ' Condition is layout in the right of this obect, as it is the
             ' condition of this item 
             If cur.type = "condition" Then
-                ' parentTop holds the width here and parentLeft the height below, so the move
-                ' keeps the size.
-                parentTop = cur.right - cur.left
+                ' The move keeps the size.
+                width = cur.right - cur.left
                 ' Placed 60 right of the parent and centred on its height.
                 cur.left = parent.right + 60
-                cur.right = cur.left + parentTop
+                cur.right = cur.left + width
 
-                parentLeft = cur.bottom - cur.top
-                cur.top = (parent.bottom + parent.top) \ 2 - parentLeft \ 2
-                cur.bottom = cur.top + parentLeft
+                height = cur.bottom - cur.top
+                cur.top = (parent.bottom + parent.top) \ 2 - height \ 2
+                cur.bottom = cur.top + height
             Else
                 ' Update the location of this object
-                parentTop = cur.right - cur.left
-                cur.left = left + dif * (curOffset - 1) - parentTop \ 2
-                cur.right = cur.left + parentTop
+                width = cur.right - cur.left
+                cur.left = left + dif * (curOffset - 1) - width \ 2
+                cur.right = cur.left + width
 
-                parentLeft = cur.bottom - cur.top
+                height = cur.bottom - cur.top
                 ' Each row's top is 80 from the parent's bottom edge.
                 cur.top = parent.bottom - 80
-                cur.bottom = cur.top + parentLeft
+                cur.bottom = cur.top + height
 
 
                 ' Move the current pointer to the next child
@@ -350,13 +349,13 @@ NextConnect_Point:
             If _undoBuffer.Contains(CStr(curObj.ElementID)) = False Then
                 GoTo Undo_Nextpoint
             End If
-            Dim bufferdObj As MyDiagramObject = _undoBuffer(CStr(curObj.ElementID))
+            Dim bufferedObj As MyDiagramObject = _undoBuffer(CStr(curObj.ElementID))
 
             With curObj
-                .left = bufferdObj.left
-                .right = bufferdObj.right
-                .top = bufferdObj.top
-                .bottom = bufferdObj.bottom
+                .left = bufferedObj.left
+                .right = bufferedObj.right
+                .top = bufferedObj.top
+                .bottom = bufferedObj.bottom
                 .Update()
             End With
 Undo_Nextpoint:
