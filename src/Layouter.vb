@@ -109,7 +109,7 @@ Public Class Layouter
         parent.type = elem.Stereotype
 
         ' Check the tree
-        If InStr(_checkedIDs, "," + CStr(elem.ElementID) + ",") <> Nothing Then
+        If InStr(_checkedIDs, "," + CStr(elem.ElementID) + ",") <> 0 Then
             MsgBox(My.Resources.MSG_FOUNDCIRCULATION + elem.Name, vbCritical, My.Resources.TITLE_MESSAGEBOX)
             Return False
         End If
@@ -118,7 +118,7 @@ Public Class Layouter
 
         For Each conn As EA.Connector In elem.Connectors
             ' Find the next layer of child
-            objID = Nothing
+            objID = 0
 
             ' Ordinary connectors are followed from supplier to client; condition connectors are
             ' followed the other way, and only from an INHIBITgate.
@@ -128,8 +128,8 @@ Public Class Layouter
                 objID = conn.SupplierID
             End If
 
-            ' An objID of Nothing is 0, so no child was found on this connector.
-            If objID = Nothing Then
+            ' An objID of 0 means no child was found on this connector.
+            If objID = 0 Then
                 ' Only flow target object need layout
                 GoTo NextConnect_Point
             End If
@@ -281,7 +281,7 @@ NextConnect_Point:
             Me.UpdatePos(cur)
 
             ' Then update the connector line
-            If cur.connectorID <> Nothing Then
+            If cur.connectorID <> 0 Then
                 Me.UpdateLinkPath(_diagramLinkBuffer(CStr(cur.connectorID)), parent, cur)
                 Me.UpdateConnectorStyle(cur.connectorID)
             End If
@@ -373,8 +373,7 @@ Undo_Nextpoint:
 
     ' If there is an undoable one.
     Public Function IsUndoable() As Boolean
-        ' Count compared with Nothing means Count = 0.
-        If _undoBuffer.Count = Nothing Then
+        If _undoBuffer.Count = 0 Then
             Return False
         Else
             Return True
