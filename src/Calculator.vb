@@ -137,9 +137,9 @@ Public Class Calculator
 
                         For Each childConnector In andOrOrGateElem.Connectors
                             If (childConnector.Stereotype = "Connector" Or childConnector.Stereotype = "Connector2") And childConnector.SupplierID = andOrOrGateElem.ElementID Then
-                                Dim childAndOrOrGateElem0 As EA.Element
-                                childAndOrOrGateElem0 = g_rep.GetElementByID(childConnector.ClientID)
-                                retProbability = retProbability.CalculateOr(CalculateProbabilityRecursive(childAndOrOrGateElem0, checkIDs))
+                                Dim orGateChildEventElem As EA.Element
+                                orGateChildEventElem = g_rep.GetElementByID(childConnector.ClientID)
+                                retProbability = retProbability.CalculateOr(CalculateProbabilityRecursive(orGateChildEventElem, checkIDs))
                                 hasChild = True
                             End If
                         Next

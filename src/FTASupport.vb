@@ -265,7 +265,7 @@ Err_:
     End Function
 
     ' Convert localed type name to stereo-type
-    Private Function GetSterepTypeName(ByVal stereotype As String) As String
+    Private Function GetStereotypeName(ByVal stereotype As String) As String
         Select Case stereotype
             Case My.Resources.ELEMENTTYPE_ANDGATE
                 Return "ANDgate"
@@ -405,8 +405,8 @@ Err_:
         SaveCurrentDiagram()
 
         With elem
-            .Stereotype = GetSterepTypeName(dlg.ComboBoxType.Text)
-            .StereotypeEx = GetSterepTypeName(dlg.ComboBoxType.Text)
+            .Stereotype = GetStereotypeName(dlg.ComboBoxType.Text)
+            .StereotypeEx = GetStereotypeName(dlg.ComboBoxType.Text)
             ' Gates always stay unnamed, matching EA_OnPostNewElement.
             .Name = ""
             .Update()
@@ -444,8 +444,8 @@ Err_:
             ' Alias is the name with CR/LF pairs removed. For example, "Pump" & vbCrLf & "fails"
             ' becomes "Pumpfails".
             .Alias = Replace(dlg.TextBoxName.Text, vbCrLf, "")
-            .Stereotype = GetSterepTypeName(dlg.ComboBoxType.Text)
-            .StereotypeEx = GetSterepTypeName(dlg.ComboBoxType.Text)
+            .Stereotype = GetStereotypeName(dlg.ComboBoxType.Text)
+            .StereotypeEx = GetStereotypeName(dlg.ComboBoxType.Text)
             .Update()
         End With
         elem.TaggedValues.Refresh()

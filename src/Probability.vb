@@ -6,7 +6,7 @@ Imports EA
 ''' </summary>
 Public Class Probability
 
-    Private _probalility As Double = 0
+    Private _probability As Double = 0
     Private _fitValue As Double = 0
     Private _cleared As Boolean
     Private _elementName As String
@@ -19,14 +19,14 @@ Public Class Probability
             If isFitValue Then
                 Return _fitValue
             Else
-                Return _probalility
+                Return _probability
             End If
         End Get
         Set(value As Double)
             If isFitValue Then
                 _fitValue = value
             Else
-                _probalility = value
+                _probability = value
             End If
         End Set
     End Property
@@ -50,7 +50,7 @@ Public Class Probability
         ' sign. Non-numeric text makes CDbl throw.
         If tag.Value.EndsWith("%") Then
             '%表示なら、ファイルはpとして保持する
-            Me._probalility = CDbl(tag.Value.Replace("%", "")) / 100
+            Me._probability = CDbl(tag.Value.Replace("%", "")) / 100
             Me.isFitValue = False
             Me.isPercentValue = True
         ElseIf My.Settings.FITmode Then
@@ -58,7 +58,7 @@ Public Class Probability
             Me.isFitValue = True
             Me._fitValue = CDbl(tag.Value)
         Else
-            Me._probalility = CDbl(tag.Value)
+            Me._probability = CDbl(tag.Value)
 
         End If
 
@@ -77,9 +77,9 @@ Public Class Probability
         If isFitValue Then
             Return CStr(_fitValue)
         ElseIf isPercentValue Then
-            Return CStr(_probalility * 100) & "%"
+            Return CStr(_probability * 100) & "%"
         Else
-            Return CStr(_probalility)
+            Return CStr(_probability)
         End If
     End Function
 
@@ -158,13 +158,13 @@ Public Class Probability
     Private Sub EnsureCorrectValue()
         ' FIT values are never clamped; only probabilities are kept between 0 and 1.
         If Me.isFitValue Then Exit Sub
-        If _probalility > 1 Then
+        If _probability > 1 Then
             MsgBox(My.Resources.MSG_CHANGEPROBERBILITY & _elementName, MsgBoxStyle.Information, My.Resources.TITLE_MESSAGEBOX)
-            _probalility = 1
+            _probability = 1
         End If
-        If _probalility < 0 Then
+        If _probability < 0 Then
             MsgBox(My.Resources.MSG_PROBERBILITYERROR & _elementName, MsgBoxStyle.Information, My.Resources.TITLE_MESSAGEBOX)
-            _probalility = 0
+            _probability = 0
         End If
     End Sub
 End Class
