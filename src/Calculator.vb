@@ -31,11 +31,7 @@ Public Class Calculator
             Return
         End If
 
-        Dim diaType As String
-
-        diaType = diagram.StyleEx
-
-        If Not diaType.Contains(My.Resources.STRING_MDGTYPENAME) Then
+        If Not diagram.StyleEx.Contains(My.Resources.STRING_MDGTYPENAME) Then
             MsgBox(My.Resources.MSG_CANTUSEFEATURE, MsgBoxStyle.Exclamation, My.Resources.TITLE_MESSAGEBOX)
             Return
         End If

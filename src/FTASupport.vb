@@ -149,7 +149,7 @@ Err_:
 
         ' Return - if not in an FTA diagram
         Dim diagram As EA.Diagram = Repository.GetCurrentDiagram
-        If Repository.GetCurrentDiagram Is Nothing Then Return False
+        If diagram Is Nothing Then Return False
         ' The diagram counts as FTA only if its StyleEx contains the MDG type name.
         If Not diagram.StyleEx.Contains(My.Resources.STRING_MDGTYPENAME) Then Return False
 
